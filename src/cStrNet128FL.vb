@@ -6,6 +6,12 @@
 ''' </summary>
 Public Class cStrNet128FL
 
+    ' Asc and Chr go through the current ANSI code page, which .NET has only once the code
+    ' pages provider is registered.
+    Shared Sub New()
+        System.Text.Encoding.RegisterProvider(System.Text.CodePagesEncodingProvider.Instance)
+    End Sub
+
     'Code 128 A, encode le texte
     Function Cod128A(ByVal newValue As String) As String
 

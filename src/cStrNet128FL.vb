@@ -412,9 +412,9 @@ Public Class cStrNet128FL
         Dim mord As Integer
         Dim demNum As Integer
 
-        expand = newValue
-        ' An odd-length value gets a leading "0" so the digits split evenly into pairs. "123"
-        ' becomes "0123" and is read as 01 and 23, not as 12 and a lone 3.
+        expand = RTrim(LTrim(newValue))
+        ' The trimmed value, if of odd length, gets a leading "0" so the digits split evenly into
+        ' pairs. "123" becomes "0123" and is read as 01 and 23, not as 12 and a lone 3.
         If Len(expand) Mod 2 = 1 Then expand = "0" & expand
         ' Asc must read this prefix as 205 for the set C branch to run. Otherwise the result
         ' is an empty string.

@@ -40,6 +40,8 @@ Public Class cStrNet128FLTests
     <Fact>
     Public Sub Cod128CPadsOddLengthWithLeadingZero()
         Assert.Equal(ChrW(205) & "!7Q" & ChrW(211), Coder.Cod128C("123"))
+        ' Parity is judged after trimming: " 123" is read as 01 and 23, like "123".
+        Assert.Equal(ChrW(205) & "!7Q" & ChrW(211), Coder.Cod128C(" 123"))
     End Sub
 
 End Class

@@ -25,7 +25,7 @@ Public Class cStrNet128FL
         ' arithmetic. This relies on late conversion from String to Double, so the code does
         ' not compile with Option Strict On.
         Dim Current, FullText, TextHT, Solution, i As String
-        Dim Len_Renamed, Value, wVerif, intFinText As Integer
+        Dim intTextLen, Value, wVerif, intFinText As Integer
         Dim intTextDeb, wCtrl, wValue, Ctrl_Chiff As Integer
         Dim chdeb, chfin As String
         Dim mord As Integer
@@ -42,7 +42,7 @@ Public Class cStrNet128FL
         'cherche la table d'encodage :
         i = CInt(Asc(Left(strText, 1)))
         If i = STARTA Or i = STARTB Then
-            Len_Renamed = Len(strText)
+            intTextLen = Len(strText)
             intTextDeb = 2
             wCtrl = 1
             chdeb = ""
@@ -55,7 +55,7 @@ Public Class cStrNet128FL
             demNum = 0
             ' The first phase copies characters as they are into chdeb. Each is weighted by
             ' its position (wCtrl) with value Asc - 32, until Chr(199) asks for set C.
-            Do While intTextDeb <= Len_Renamed
+            Do While intTextDeb <= intTextLen
                 mord = (Asc(Mid(strText, intTextDeb, 1)))
                 Current = Mid(strText, intTextDeb, 1)
                 If mord <> 199 Then   'Condition modif 06/06/2006
@@ -90,7 +90,7 @@ Public Class cStrNet128FL
             ' wCtrl is not reset here, so the weights keep counting positions across the
             ' switch. Restarting it at 1 would give a wrong check character.
             If demNum = 1 Then
-                Do While intTextDeb <= Len_Renamed
+                Do While intTextDeb <= intTextLen
                     ' Digits are read two at a time, so "12" prints as Chr(44) and adds 12
                     ' times its weight. At the end of an odd-length tail, Mid returns one
                     ' digit, which is encoded by its own value: "7" gives Chr(39), value 7.
@@ -126,7 +126,7 @@ Public Class cStrNet128FL
 
         'sauve aussi la table d'encodage :
         If i = 205 Then
-            Len_Renamed = Len(strText)
+            intTextLen = Len(strText)
             intTextDeb = 2
             chfin = ""
             wCtrl = 1
@@ -134,7 +134,7 @@ Public Class cStrNet128FL
             intFinText = 0
             chdeb = ""
             wValue = 0
-            Do While intTextDeb <= Len_Renamed
+            Do While intTextDeb <= intTextLen
                 FullText = Mid(strText, intTextDeb, 2)
                 If IsNumeric(Left(FullText, 1)) Then
                     If FullText = 0 Then Current = Chr(194)
@@ -167,7 +167,7 @@ Public Class cStrNet128FL
                 End If
             Loop
             If intFinText = 1 Then
-                Do While intTextDeb <= Len_Renamed
+                Do While intTextDeb <= intTextLen
                     mord = (Asc(Mid(strText, intTextDeb, 1)))
                     Current = Mid(strText, intTextDeb, 1)
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))
@@ -231,7 +231,7 @@ Public Class cStrNet128FL
         Const STARTB As Integer = 204
         Dim strText As String
         Dim Current, FullText, TextHT, Solution, i As String
-        Dim Len_Renamed, Value, wVerif, intFinText As Integer
+        Dim intTextLen, Value, wVerif, intFinText As Integer
         Dim intTextDeb, wCtrl, wValue, Ctrl_Chiff As Integer
         Dim chdeb, chfin As String
         Dim mord As Integer
@@ -247,7 +247,7 @@ Public Class cStrNet128FL
         'cherche la table d'encodage :
         i = CInt(Asc(Left(strText, 1)))
         If i = STARTA Or i = STARTB Then
-            Len_Renamed = Len(strText)
+            intTextLen = Len(strText)
             intTextDeb = 2
             wCtrl = 1
             chdeb = ""
@@ -255,7 +255,7 @@ Public Class cStrNet128FL
             wValue = 0
             Ctrl_Chiff = 0 'bloque/débloque le contrôle de chiffre
             demNum = 0
-            Do While intTextDeb <= Len_Renamed
+            Do While intTextDeb <= intTextLen
                 mord = CInt(Asc(Mid(strText, intTextDeb, 1)))
                 Current = Mid(strText, intTextDeb, 1)
                 If mord <> 199 Then   'Condition modif 06/06/2006
@@ -282,7 +282,7 @@ Public Class cStrNet128FL
                 End If 'end condition
             Loop
             If demNum = 1 Then
-                Do While intTextDeb <= Len_Renamed
+                Do While intTextDeb <= intTextLen
                     FullText = Mid(strText, intTextDeb, 2)
                     If IsNumeric(Left(FullText, 1)) Then
                         If FullText = 0 Then Current = Chr(194)
@@ -311,7 +311,7 @@ Public Class cStrNet128FL
 
         'sauve aussi la table d'encodage :
         If i = 205 Then
-            Len_Renamed = Len(strText)
+            intTextLen = Len(strText)
             intTextDeb = 2
             chfin = ""
             wCtrl = 1
@@ -319,7 +319,7 @@ Public Class cStrNet128FL
             intFinText = 0
             chdeb = ""
             wValue = 0
-            Do While intTextDeb <= Len_Renamed
+            Do While intTextDeb <= intTextLen
                 FullText = Mid(strText, intTextDeb, 2)
                 If IsNumeric(Left(FullText, 1)) Then
                     If FullText = 0 Then Current = Chr(194)
@@ -349,7 +349,7 @@ Public Class cStrNet128FL
                 End If
             Loop
             If intFinText = 1 Then
-                Do While intTextDeb <= Len_Renamed
+                Do While intTextDeb <= intTextLen
                     mord = Asc(Mid(strText, intTextDeb, 1))
                     Current = Mid(strText, intTextDeb, 1)
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))
@@ -406,7 +406,7 @@ Public Class cStrNet128FL
         Const STARTB As Integer = 204
         Dim strText, expand As String
         Dim Current, FullText, TextHT, Solution, i As String
-        Dim Len_Renamed, Value, wVerif, intFinText As Integer
+        Dim intTextLen, Value, wVerif, intFinText As Integer
         Dim intTextDeb, wCtrl, wValue, Ctrl_Chiff As Integer
         Dim chdeb, chfin As String
         Dim mord As Integer
@@ -426,7 +426,7 @@ Public Class cStrNet128FL
         'cherche la table d'encodage :
         i = CInt(Asc(Left(strText, 1)))
         If i = STARTA Or i = STARTB Then
-            Len_Renamed = Len(strText)
+            intTextLen = Len(strText)
             intTextDeb = 2
             wCtrl = 1
             chdeb = ""
@@ -434,7 +434,7 @@ Public Class cStrNet128FL
             wValue = 0
             Ctrl_Chiff = 0 'bloque/débloque le contrôle de chiffre
             demNum = 0
-            Do While intTextDeb <= Len_Renamed
+            Do While intTextDeb <= intTextLen
                 mord = CInt(Asc(Mid(strText, intTextDeb, 1)))
                 Current = Mid(strText, intTextDeb, 1)
                 If mord <> 199 Then   'Condition modif 06/06/2006
@@ -461,7 +461,7 @@ Public Class cStrNet128FL
                 End If 'end condition
             Loop
             If demNum = 1 Then
-                Do While intTextDeb <= Len_Renamed
+                Do While intTextDeb <= intTextLen
                     FullText = Mid(strText, intTextDeb, 2)
                     If IsNumeric(Left(FullText, 1)) Then
                         If FullText = 0 Then Current = Chr(194)
@@ -490,7 +490,7 @@ Public Class cStrNet128FL
 
         'sauve aussi la table d'encodage :
         If i = 205 Then
-            Len_Renamed = Len(strText)
+            intTextLen = Len(strText)
             intTextDeb = 2
             chfin = ""
             wCtrl = 1
@@ -498,7 +498,7 @@ Public Class cStrNet128FL
             intFinText = 0
             chdeb = ""
             wValue = 0
-            Do While intTextDeb <= Len_Renamed
+            Do While intTextDeb <= intTextLen
                 FullText = Mid(strText, intTextDeb, 2)
                 If IsNumeric(Left(FullText, 1)) Then
                     If FullText = 0 Then Current = Chr(194)
@@ -528,7 +528,7 @@ Public Class cStrNet128FL
                 End If
             Loop
             If intFinText = 1 Then
-                Do While intTextDeb <= Len_Renamed
+                Do While intTextDeb <= intTextLen
                     mord = CInt(Asc(Mid(strText, intTextDeb, 1)))
                     Current = Mid(strText, intTextDeb, 1)
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))

@@ -40,7 +40,7 @@ Public Class cStrNet128FL
         chfin = Nothing
         Cod128A = ""
         'cherche la table d'encodage :
-        i = CInt(Asc(Left(strText, 1)))
+        i = Asc(Left(strText, 1))
         If i = STARTA Or i = STARTB Then
             intTextLen = Len(strText)
             intTextDeb = 2
@@ -56,7 +56,7 @@ Public Class cStrNet128FL
             ' The first phase copies characters as they are into chdeb. Each is weighted by
             ' its position (wCtrl) with value Asc - 32, until Chr(199) asks for set C.
             Do While intTextDeb <= intTextLen
-                mord = (Asc(Mid(strText, intTextDeb, 1)))
+                mord = Asc(Mid(strText, intTextDeb, 1))
                 Current = Mid(strText, intTextDeb, 1)
                 If mord <> 199 Then   'Condition modif 06/06/2006
                     ' Font characters 194 to 202 stand for values 0 and 95 to 102. Current
@@ -168,7 +168,7 @@ Public Class cStrNet128FL
             Loop
             If intFinText = 1 Then
                 Do While intTextDeb <= intTextLen
-                    mord = (Asc(Mid(strText, intTextDeb, 1)))
+                    mord = Asc(Mid(strText, intTextDeb, 1))
                     Current = Mid(strText, intTextDeb, 1)
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))
                     If mord = 196 Then mord = (128 And (Current = Chr(196)))
@@ -245,7 +245,7 @@ Public Class cStrNet128FL
         chfin = Nothing
         Cod128B = ""
         'cherche la table d'encodage :
-        i = CInt(Asc(Left(strText, 1)))
+        i = Asc(Left(strText, 1))
         If i = STARTA Or i = STARTB Then
             intTextLen = Len(strText)
             intTextDeb = 2
@@ -256,7 +256,7 @@ Public Class cStrNet128FL
             Ctrl_Chiff = 0 'bloque/débloque le contrôle de chiffre
             demNum = 0
             Do While intTextDeb <= intTextLen
-                mord = CInt(Asc(Mid(strText, intTextDeb, 1)))
+                mord = Asc(Mid(strText, intTextDeb, 1))
                 Current = Mid(strText, intTextDeb, 1)
                 If mord <> 199 Then   'Condition modif 06/06/2006
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))
@@ -424,7 +424,7 @@ Public Class cStrNet128FL
         chfin = Nothing
         Cod128C = ""
         'cherche la table d'encodage :
-        i = CInt(Asc(Left(strText, 1)))
+        i = Asc(Left(strText, 1))
         If i = STARTA Or i = STARTB Then
             intTextLen = Len(strText)
             intTextDeb = 2
@@ -435,7 +435,7 @@ Public Class cStrNet128FL
             Ctrl_Chiff = 0 'bloque/débloque le contrôle de chiffre
             demNum = 0
             Do While intTextDeb <= intTextLen
-                mord = CInt(Asc(Mid(strText, intTextDeb, 1)))
+                mord = Asc(Mid(strText, intTextDeb, 1))
                 Current = Mid(strText, intTextDeb, 1)
                 If mord <> 199 Then   'Condition modif 06/06/2006
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))
@@ -529,7 +529,7 @@ Public Class cStrNet128FL
             Loop
             If intFinText = 1 Then
                 Do While intTextDeb <= intTextLen
-                    mord = CInt(Asc(Mid(strText, intTextDeb, 1)))
+                    mord = Asc(Mid(strText, intTextDeb, 1))
                     Current = Mid(strText, intTextDeb, 1)
                     If mord = 194 Then mord = (32 And (Current = Chr(194)))
                     If mord = 196 Then mord = (128 And (Current = Chr(196)))

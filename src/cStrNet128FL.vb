@@ -24,7 +24,7 @@ Public Class cStrNet128FL
         ' i, FullText and the other String locals are compared with numbers and used in
         ' arithmetic. This relies on late conversion from String to Double, so the code does
         ' not compile with Option Strict On.
-        Dim Current, FullText, TextHT, Solution, i As String
+        Dim Current, FullText, TextHT, i As String
         Dim intTextLen, Value, wVerif, intFinText As Integer
         Dim intTextDeb, wCtrl, wValue, Ctrl_Chiff As Integer
         Dim chdeb, chfin As String
@@ -209,14 +209,12 @@ Public Class cStrNet128FL
         ' and B. Swapping chdeb and chfin would print the symbols in an order the check
         ' character was not computed for.
         If i = STARTA Or i = STARTB Then  'mise en forme complète du numéro de code
-            Solution = Chr(CInt(i)) & chdeb & chfin & TextHT & Chr(211) 'STOP Character
-            Cod128A = Solution
+            Cod128A = Chr(CInt(i)) & chdeb & chfin & TextHT & Chr(211) 'STOP Character
         End If
 
         If i = 205 Then  'mise en forme complète du numéro de code
             ' For set C the digit part was weighted first, so chfin comes before chdeb here.
-            Solution = Chr(CInt(i)) & chfin & chdeb & TextHT & Chr(211) 'STOP Character
-            Cod128A = Solution
+            Cod128A = Chr(CInt(i)) & chfin & chdeb & TextHT & Chr(211) 'STOP Character
         End If
 
     End Function
@@ -230,7 +228,7 @@ Public Class cStrNet128FL
         Const STARTA As Integer = 203
         Const STARTB As Integer = 204
         Dim strText As String
-        Dim Current, FullText, TextHT, Solution, i As String
+        Dim Current, FullText, TextHT, i As String
         Dim intTextLen, Value, wVerif, intFinText As Integer
         Dim intTextDeb, wCtrl, wValue, Ctrl_Chiff As Integer
         Dim chdeb, chfin As String
@@ -385,13 +383,11 @@ Public Class cStrNet128FL
         If wVerif >= 1 And wVerif <= 94 Then TextHT = Chr(wVerif + 32)
 
         If i = STARTA Or i = STARTB Then  'mise en forme complète du numéro de code
-            Solution = Chr(CInt(i)) & chdeb & chfin & TextHT & Chr(211) 'STOP Character
-            Cod128B = Solution
+            Cod128B = Chr(CInt(i)) & chdeb & chfin & TextHT & Chr(211) 'STOP Character
         End If
 
         If i = 205 Then  'mise en forme complète du numéro de code
-            Solution = Chr(CInt(i)) & chfin & chdeb & TextHT & Chr(211) 'STOP Character
-            Cod128B = Solution
+            Cod128B = Chr(CInt(i)) & chfin & chdeb & TextHT & Chr(211) 'STOP Character
         End If
 
     End Function
@@ -405,7 +401,7 @@ Public Class cStrNet128FL
         Const STARTA As Integer = 203
         Const STARTB As Integer = 204
         Dim strText, expand As String
-        Dim Current, FullText, TextHT, Solution, i As String
+        Dim Current, FullText, TextHT, i As String
         Dim intTextLen, Value, wVerif, intFinText As Integer
         Dim intTextDeb, wCtrl, wValue, Ctrl_Chiff As Integer
         Dim chdeb, chfin As String
@@ -564,14 +560,12 @@ Public Class cStrNet128FL
         If wVerif >= 1 And wVerif <= 94 Then TextHT = Chr(wVerif + 32)
 
         If i = STARTA Or i = STARTB Then  'mise en forme complète du numéro de code
-            Solution = Chr(CInt(i)) & chdeb & chfin & TextHT & Chr(211) 'STOP Character
-            Cod128C = Solution
+            Cod128C = Chr(CInt(i)) & chdeb & chfin & TextHT & Chr(211) 'STOP Character
         End If
 
         If i = 205 Then  'mise en forme complète du numéro de code
             ' Digits first, then text, matching the order in which they were weighted.
-            Solution = Chr(CInt(i)) & chfin & chdeb & TextHT & Chr(211) 'STOP Character
-            Cod128C = Solution
+            Cod128C = Chr(CInt(i)) & chfin & chdeb & TextHT & Chr(211) 'STOP Character
         End If
 
     End Function

@@ -414,7 +414,7 @@ Public Class cStrNet128FL
         If Len(expand) Mod 2 = 1 Then expand = "0" & expand
         ' Asc must read this prefix as 205 for the set C branch to run. Otherwise the result
         ' is an empty string.
-        strText = "Í" & RTrim(LTrim(expand))
+        strText = "Í" & expand
 
         chdeb = Nothing
         chfin = Nothing
